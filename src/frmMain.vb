@@ -1000,6 +1000,63 @@ Public Class frmMain
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Reply handler, on the UI thread. ssnStat tells which request the line answers. Every reply
+    ''' disarms the timeout and releases DataSend for the next entry.
+    ''' </summary>
+    Private Sub DataAnalyze(ByVal str As String)
+        Dim strData() As String = str.Split(","c)
+
+        Try
+            Select Case ssnStat
+                Case SendStateNum.REQ_IDN
+                    '機種名
+                    pspPS(intDevAddr).strName = str
+                    ToolStripStatusLabel1.Text = str & " (アドレス:" & intDevAddr.ToString & ")"
+                    respDevice.Set()
+
+                Case SendStateNum.REQ_TK17
+                    '定格 L / H
+                    strDevice_Info = str
+                    GetTypeParam(pspPS(intDevAddr))
+
+                Case SendStateNum.REQ_VOLT
+                    '設定電圧,設定電流
+                    pspPS(intDevAddr).dblVolt = Val(strData(0))
+                    pspPS(intDevAddr).dblCurr = Val(strData(1))
+
+                Case SendStateNum.REQ_TK9
+                    'OVP,OCP
+                    pspPS(intDevAddr).dblOvp = Val(strData(0))
+                    pspPS(intDevAddr).dblOcp = Val(strData(1))
+                    frmControl.frmControlInitialize(pspPS(intDevAddr))
+
+                Case SendStateNum.REQ_MEAS_VOLT
+                    '測定電圧,測定電流
+                    pspPS(intDevAddr).dblMeasVolt = Val(strData(0))
+                    pspPS(intDevAddr).dblMeasCurr = Val(strData(1))
+                    pspPS(intDevAddr).dblMeasPow = pspPS(intDevAddr).dblMeasVolt * pspPS(intDevAddr).dblMeasCurr
+                    MonitorRenewal()
+
+                Case SendStateNum.REQ_MEAS_STAT
+                    '測定状態
+                    pspPS(intDevAddr).lngStatus = CLng(Val(str))
+                    sbPsStatus.Clear()
+                    If 0 < (pspPS(intDevAddr).lngStatus And STAT_OVP_ALM) Then sbPsStatus.Append("OVP ")
+                    If 0 < (pspPS(intDevAddr).lngStatus And STAT_OCP_ALM) Then sbPsStatus.Append("OCP ")
+                    If 0 < (pspPS(intDevAddr).lngStatus And STAT_OHP_ALM) Then sbPsStatus.Append("OHP ")
+                    MonitorRenewal()
+
+                Case SendStateNum.REQ_FREE
+                    frmFreeCmd.DataReceive(str)
+            End Select
+        Catch ex As Exception
+        End Try
+
+        tmMagange.lngTmo = 0
+        receiveDone.Set()
+    End Sub
+
     Private Sub SendCallback(ByVal ar As System.IAsyncResult)
         Try
         Catch ex As Exception

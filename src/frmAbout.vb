@@ -1,0 +1,2 @@
+Public Class frmAbout
+End Class

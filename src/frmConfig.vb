@@ -1,0 +1,2 @@
+Public Class frmConfig
+End Class

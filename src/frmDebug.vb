@@ -1,0 +1,4 @@
+Public Class frmDebug
+    Public Sub RenewalTextBox()
+    End Sub
+End Class

@@ -1,0 +1,2 @@
+Public Class frmFunction
+End Class

@@ -1,0 +1,3 @@
+Public Class frmImport
+    Public Property FilePath As String
+End Class

@@ -1,0 +1,2 @@
+Public Class frmRealTimeViewer
+End Class
