@@ -1970,8 +1970,8 @@ Public Class frmMain
             Else
                 EnqueSend("OT1", SendStateNum.WAIT_ACK)
             End If
-            ' Start time of the ON period.
-            seStopEvent.dtStartTime = DateTime.Now
+            ' Start time of the ON period, which names the log file and its elapsed column.
+            mfLogData.dtStartDate = DateTime.Now
         End If
     End Sub
 
