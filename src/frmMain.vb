@@ -509,7 +509,7 @@ Public Class frmMain
         End Try
     End Function
 
-    Private Function Decrypt(ByVal text As String) As String
+    Friend Function Decrypt(ByVal text As String) As String
         Try
             Dim aes As New System.Security.Cryptography.AesCryptoServiceProvider()
             aes.BlockSize = 128
