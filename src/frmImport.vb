@@ -41,14 +41,19 @@ Public Class frmImport
             Return
         End If
 
+        Dim dgvRow(lstCell.Count - 1) As DataGridViewRow
+
         ' Each row's time runs to the next sample. The last row keeps the interval before it, and a
         ' single row gets 0.
         For index = 0 To lstCell.Count - 1
             If index < lstCell.Count - 1 Then
                 lngTime = lstElapsed(index + 1) - lstElapsed(index)
             End If
-            DataGridView1.Rows.Add(lstCell(index)(0), lstCell(index)(1), lstCell(index)(3), lstCell(index)(4), lngTime.ToString)
+            dgvRow(index) = New DataGridViewRow
+            dgvRow(index).CreateCells(DataGridView1, lstCell(index)(0), lstCell(index)(1), lstCell(index)(3), lstCell(index)(4), lngTime.ToString)
         Next
+        ' One AddRange: Rows.Add row by row takes minutes for a full 65000-row log under Mono.
+        DataGridView1.Rows.AddRange(dgvRow)
     End Sub
 
     ''' <summary>
