@@ -1741,7 +1741,7 @@ Public Class frmMain
                                 intRetry = intRetry - 1
 
                                 If ssnStat = SendStateNum.REQ_IDN Then
-                                    If intRetry = 3 Then
+                                    If intRetry = SEND_RETRY_MAX - 1 Then
                                         brckup = LocalStr
                                     Else
                                         LocalStr = brckup
