@@ -968,6 +968,8 @@ Public Class frmMain
             ' Once the socket is closed, EndReceive throws. The empty Catch ends the chain of
             ' receives.
             Dim intRcvNum As Integer = sockClient.EndReceive(ar)
+            ' A peer that closed the link reads 0 bytes: the chain of receives ends there too.
+            If intRcvNum = 0 Then Return
             Dim func As New DataAnalyzeDelegate(AddressOf DataAnalyze)
             Dim lngCount As Integer = 0
             Dim str As String = sbRcvData.SetData(System.Text.Encoding.ASCII.GetString(soClientRcv.bytBuff, 0, intRcvNum))
