@@ -1,0 +1,62 @@
+<Collection("App")>
+Public Class LinkTests
+    Implements IDisposable
+
+    Private ReadOnly app As AppFixture
+
+    Public Sub New(ByVal fixture As AppFixture)
+        app = fixture
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        app.ToIdle()
+    End Sub
+
+    Private Function Unit() As frmMain.PowerSupplyProperty
+        Return app.Ui(Function()
+                          Dim psp As frmMain.PowerSupplyProperty = Nothing
+                          frmMain.GetPsParam(psp)
+                          Return psp
+                      End Function)
+    End Function
+
+    <Fact>
+    Public Sub IdentificationShowsModelAddressAndRanges()
+        Dim strLabel As String = app.Ui(Function() frmMain.ToolStripStatusLabel1.Text)
+
+        Assert.StartsWith("KX-100 (アドレス:1) / 0.00～40.95V", strLabel)
+        Assert.Contains("0.000～10.237A", strLabel)
+        Assert.Equal("KX-100L", Unit().strName)
+        Assert.Equal(44.0, Unit().dblOvp)
+    End Sub
+
+    <Fact>
+    Public Sub StatusRepliesGiveTheUnitsModeAndOutput()
+        app.Ui(Sub()
+                   frmMain.SetCv(5)
+                   frmMain.SetCc(0.2)
+                   frmMain.SetOutput(frmMain.OUT_ON)
+               End Sub)
+
+        ' 5 V into 10 ohm needs 0.5 A, over the 0.2 A set: the unit regulates current.
+        Assert.True(app.WaitFor(Function() Unit().lngStatus = (frmMain.STAT_CC_STS Or frmMain.STAT_PON_STS) AndAlso Unit().dblMeasVolt = 2.0))
+        Assert.Equal(0.2, Unit().dblMeasCurr)
+        Assert.Equal(0.4, Unit().dblMeasPow, 6)
+    End Sub
+
+    <Fact>
+    Public Sub LostLinkGoesOfflineAndReconnectRefusesAnotherFamily()
+        app.StopUnit()
+        Assert.True(app.WaitFor(Function() frmMain.intAppStat = frmMain.AppStateNum.APP_OFFLINE, 30000))
+        Assert.True(app.WaitFor(Function() frmControl.cmbAddr.Enabled))
+
+        app.StartUnit("PX-200", "L", 10)
+        app.Reconnect()
+        Assert.Contains("KXシリーズ専用", app.CloseMessage(ms:=15000))
+        Assert.Equal(frmMain.AppStateNum.APP_OFFLINE, app.Ui(Function() frmMain.intAppStat))
+
+        app.StartUnit("KX-100", "L", 10)
+        app.Reconnect()
+        Assert.True(app.WaitOnline())
+    End Sub
+End Class
