@@ -226,5 +226,6 @@ Public Class AppFixture
         ToIdle()
         Ui(Sub() frmMain.Close())
         StopUnit()
+        IO.Directory.Delete(LogDir, True)
     End Sub
 End Class
