@@ -2,11 +2,18 @@ Imports WindowsApplication
 
 <Collection("App")>
 Public Class ImportTests
+    Implements IDisposable
     Private ReadOnly app As AppFixture
     Private Const TITLE As String = "時刻,経過時間,アドレス,計測電圧,計測電流,計測電力,CVCC,状態,"
 
     Public Sub New(ByVal fixture As AppFixture)
         app = fixture
+    End Sub
+
+    ' A failed assertion must not leave the dialog open for the next test.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        app.CloseMessage(ms:=0)
+        app.Ui(Sub() If FindImport() IsNot Nothing Then FindImport().Close())
     End Sub
 
     Private Function FindImport() As frmImport
@@ -16,9 +23,7 @@ Public Class ImportTests
         Return Nothing
     End Function
 
-    ''' <summary>
-    ''' Opens frmImport on a file as File > 測定データよりインポート does.
-    ''' </summary>
+    ' Opens frmImport as File > 測定データよりインポート does.
     Private Sub OpenImport(ByVal strPath As String)
         app.UiBegin(Sub()
                         Dim f As New frmImport
@@ -49,16 +54,13 @@ Public Class ImportTests
 
         OpenImport(strPath)
         Assert.True(app.WaitFor(Function() FindImport() IsNot Nothing AndAlso FindImport().DataGridView1.Rows.Count = 3))
-        Dim strRow()() As String = app.Ui(Function()
-                                              Dim rows As New List(Of String())
-                                              For Each r As DataGridViewRow In FindImport().DataGridView1.Rows
-                                                  rows.Add({CStr(r.Cells(1).Value), CStr(r.Cells(2).Value), CStr(r.Cells(3).Value), CStr(r.Cells(4).Value)})
-                                              Next
-                                              Return rows.ToArray
-                                          End Function)
-        Assert.Equal({"0:00:00", "1.00", "0.10", "5"}, strRow(0))
-        Assert.Equal({"0:00:05", "2.00", "0.20", "89995"}, strRow(1))
-        Assert.Equal({"25:00:00", "3.00", "0.30", "89995"}, strRow(2))
+        Assert.Equal({"0:00:00 1.00 0.10 5", "0:00:05 2.00 0.20 89995", "25:00:00 3.00 0.30 89995"}, app.Ui(Function()
+            Dim strRow As New List(Of String)
+            For Each r As DataGridViewRow In FindImport().DataGridView1.Rows
+                strRow.Add(String.Join(" ", r.Cells(1).Value, r.Cells(2).Value, r.Cells(3).Value, r.Cells(4).Value))
+            Next
+            Return strRow.ToArray
+        End Function))
 
         app.Ui(Sub() FindImport().btnCancel.PerformClick())
         Assert.True(app.WaitFor(Function() FindImport() Is Nothing))
