@@ -39,7 +39,7 @@ Partial Class frmLicenseKey
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.btnCancel
-        Me.ClientSize = New System.Drawing.Size(388, 110)
+        Me.ClientSize = New System.Drawing.Size(388, 120)
         Me.ControlBox = False
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label1, Me.txtLicenseKey, Me.btnOK, Me.btnCancel})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
