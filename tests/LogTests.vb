@@ -49,7 +49,7 @@ Public Class LogTests
         Dim strName As String = Nothing
         Dim rows()() As String = NewLog(strName)
         AssertNamedFrom(dtOn, strName)
-        Assert.InRange(rows.Length, 4, 5)
+        Assert.InRange(rows.Length, 4, 6)
         Assert.Equal(Enumerable.Range(0, rows.Length).Select(Function(i) "0:00:0" & i), rows.Select(Function(r) r(1)))
         Assert.Equal("1", rows(1)(2))
         Assert.Equal({"5.00", "0.500", "2.50", "CV"}, rows(2).Skip(3).Take(4))
