@@ -1667,6 +1667,8 @@ Public Class frmMain
                     End If
 
                     Do
+                        ' Reset before the send: a reply handled before the wait below still ends it.
+                        receiveDone.Reset()
                         '送信
                         Select Case cpConfig.intInterface
                             Case IF_RS232C
@@ -1722,9 +1724,8 @@ Public Class frmMain
                             tmMagange.lngTmo = SW_MANU_SWEEP
                         End If
 
-                        ' Only a Set issued after this Reset ends the wait. Timer_Tick sets it on
-                        ' timeout, and FormClosed sets it so a closing form is not held here.
-                        receiveDone.Reset()
+                        ' Only a Set issued after the Reset before the send ends the wait. Timer_Tick
+                        ' sets it on timeout, and FormClosed sets it so a closing form is not held here.
                         receiveDone.WaitOne()
 
                         If blnRcvTimeOut Then
