@@ -40,7 +40,7 @@ Partial Class frmMonitor
         'lblVolt
         '
         Me.lblVolt.BackColor = System.Drawing.Color.Black
-        Me.lblVolt.Font = New System.Drawing.Font("MS UI Gothic", 24.0!, System.Drawing.FontStyle.Bold)
+        Me.lblVolt.Font = New System.Drawing.Font("MS UI Gothic", 20.0!, System.Drawing.FontStyle.Bold)
         Me.lblVolt.ForeColor = System.Drawing.Color.Lime
         Me.lblVolt.Location = New System.Drawing.Point(8, 36)
         Me.lblVolt.Name = "lblVolt"
@@ -51,7 +51,7 @@ Partial Class frmMonitor
         'lblCurr
         '
         Me.lblCurr.BackColor = System.Drawing.Color.Black
-        Me.lblCurr.Font = New System.Drawing.Font("MS UI Gothic", 24.0!, System.Drawing.FontStyle.Bold)
+        Me.lblCurr.Font = New System.Drawing.Font("MS UI Gothic", 20.0!, System.Drawing.FontStyle.Bold)
         Me.lblCurr.ForeColor = System.Drawing.Color.Lime
         Me.lblCurr.Location = New System.Drawing.Point(8, 80)
         Me.lblCurr.Name = "lblCurr"
@@ -62,7 +62,7 @@ Partial Class frmMonitor
         'lblPow
         '
         Me.lblPow.BackColor = System.Drawing.Color.Black
-        Me.lblPow.Font = New System.Drawing.Font("MS UI Gothic", 24.0!, System.Drawing.FontStyle.Bold)
+        Me.lblPow.Font = New System.Drawing.Font("MS UI Gothic", 20.0!, System.Drawing.FontStyle.Bold)
         Me.lblPow.ForeColor = System.Drawing.Color.Lime
         Me.lblPow.Location = New System.Drawing.Point(8, 124)
         Me.lblPow.Name = "lblPow"

@@ -76,7 +76,7 @@ Public Class frmProgView
 
         g.DrawString("電圧[V]", fnt, Brushes.Red, rc.Left + 2, rc.Top + 2)
         g.DrawString("電流[A]", fnt, Brushes.Blue, rcPlot.Right, rc.Top + 2)
-        g.DrawString("時間[s]", fnt, Brushes.Black, rcPlot.Right - 40, rcPlot.Bottom + 12)
+        g.DrawString("時間[s]", fnt, Brushes.Black, rcPlot.Right + 2, rcPlot.Bottom + 8)
         For i = 0 To 4
             Dim y As Single = CSng(rcPlot.Bottom - rcPlot.Height * i / 4)
             g.DrawLine(Pens.LightGray, rcPlot.Left, y, rcPlot.Right, y)
