@@ -141,6 +141,13 @@ Public Class ViewerTests
                        frmProgView.NothingProg()
                    End Sub)
             Assert.NotEqual(Color.Red.ToArgb, ViewPixel(1, 5, 10, 24).ToArgb)
+            ' The notice is written near the top left, where the plot is otherwise empty.
+            Assert.True(app.Ui(Function()
+                                   Using bmp As New Bitmap(300, 50)
+                                       frmProgView.DrawToBitmap(bmp, New Rectangle(0, 0, 300, 50))
+                                       Return Enumerable.Range(60, 150).Any(Function(x) Enumerable.Range(30, 15).Any(Function(y) bmp.GetPixel(x, y).R < 100))
+                                   End Using
+                               End Function))
         Finally
             app.Ui(Sub() frmProgView.Close())
         End Try
