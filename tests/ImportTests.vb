@@ -39,6 +39,46 @@ Public Class ImportTests
     End Function
 
     ''' <summary>
+    ''' A log the program writes while output is on imports as ステップ rows of its measured voltage
+    ''' and current, and that program runs on the unit.
+    ''' </summary>
+    <Fact>
+    Public Sub LogWrittenByTheProgramImportsAndRuns()
+        app.Ui(Sub()
+                   frmControl.nudCurr.Value = 1
+                   frmControl.nudVolt.Value = 4
+                   frmControl.btnOutOn.PerformClick()
+               End Sub)
+        Thread.Sleep(3500)
+        app.Ui(Sub() frmControl.btnOutOff.PerformClick())
+        Thread.Sleep(1500)
+        Dim strLog() As String = IO.Directory.GetFiles(app.LogDir, "*_0001.csv")
+        Array.Sort(strLog)
+        Dim strLine() As String = IO.File.ReadAllLines(strLog(strLog.Length - 1))
+
+        OpenImport(strLog(strLog.Length - 1))
+        Assert.True(app.WaitFor(Function() FindImport() IsNot Nothing AndAlso FindImport().DataGridView1.Rows.Count = strLine.Length - 1))
+        app.Ui(Sub() FindImport().btnOK.PerformClick())
+        Assert.True(app.WaitFor(Function() FindImport() Is Nothing))
+
+        Assert.Equal(strLine.Length - 2, app.Ui(Function() frmControl.intProgEnd))
+        Assert.True(app.Ui(Function() frmControl.mblnEdit))
+        For i As Integer = 1 To strLine.Length - 1
+            Dim strCell() As String = strLine(i).Split(","c)
+            Dim index As Integer = i - 1
+            Assert.Equal({strCell(3), strCell(4), "ステップ"}, app.Ui(Function() {frmControl.DataGridCol0(index), frmControl.DataGridCol1(index), frmControl.DataGridCol3(index)}))
+        Next
+
+        app.Ui(Sub() frmControl.btnStart.PerformClick())
+        Assert.True(app.WaitFor(Function()
+                                    Dim psp As frmMain.PowerSupplyProperty = Nothing
+                                    frmMain.GetPsParam(psp)
+                                    Return frmMain.intAppStat = frmMain.AppStateNum.APP_PROGRAM_RUN AndAlso psp.dblMeasVolt = 4
+                                End Function))
+        app.ToIdle()
+    End Sub
+
+    ''' <summary>
     ''' A restart writes the title again; hours run past 24; the last row keeps the interval before
     ''' it. Cancel then leaves the program as it was.
     ''' </summary>
