@@ -3216,11 +3216,13 @@ Public Class frmMain
             frmProgView.Size = New Size(CInt(Me.ClientRectangle.Width / 2) - 2, Me.ClientRectangle.Height - StatusStrip.Height - MenuStrip.Height - 4)
             frmProgView.Location = New Point(0, 0)
 
+            frmProgView.Close()
         End If
 
         If frmRealTimeViewer.Visible Then
             frmRealTimeViewer.Size = New Size(CInt(Me.ClientRectangle.Width / 2) - 2, Me.ClientRectangle.Height - StatusStrip.Height - MenuStrip.Height - 4)
             frmRealTimeViewer.Location = New Point(CInt(Me.ClientRectangle.Width / 2) - 2, 0)
+            frmRealTimeViewer.Close()
         End If
     End Sub
 
