@@ -100,8 +100,11 @@ Public Class frmProgView
         fnt.Dispose()
     End Sub
 
+    ' The close box, the Window menu and arrange only hide it: its size and place stay for the next Show.
     Private Sub frmProgView_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Hide()
             frmMain.chkProgview.Checked = False
         End If
     End Sub

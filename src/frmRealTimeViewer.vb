@@ -8,11 +8,11 @@ Public Class frmRealTimeViewer
     Friend lstVolt As New List(Of Double)
     Friend lstCurr As New List(Of Double)
 
-    Private Sub frmRealTimeViewer_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-        tmrRealTime.Enabled = True
+    Private Sub frmRealTimeViewer_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
+        tmrRealTime.Enabled = Me.Visible
     End Sub
 
-    ' One sample of frmMain's measured values on each tick while the window is open.
+    ' One sample of frmMain's measured values on each tick while the window is shown.
     Private Sub tmrRealTime_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrRealTime.Tick
         Dim psp As frmMain.PowerSupplyProperty = Nothing
 
@@ -36,8 +36,11 @@ Public Class frmRealTimeViewer
         frmProgView.DrawGraph(e.Graphics, Me.ClientRectangle, lstT, lstVolt, lstCurr, SAMPLE_MAX * SAMPLE_SEC)
     End Sub
 
+    ' The close box, the Window menu and arrange only hide it: its size and place stay for the next Show.
     Private Sub frmRealTimeViewer_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Hide()
             frmMain.chkRealview.Checked = False
         End If
     End Sub

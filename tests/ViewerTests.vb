@@ -193,9 +193,12 @@ Public Class ViewerTests
                        frmMain.DefaultLocation.PerformClick()
                    End Sub)
             Assert.Equal(app.Ui(Function() New Point(frmControl.Width, 0)), app.Ui(Function() frmMonitor.Location))
+            ' The viewer, which would cover the panel and the monitor, is put away at its place.
+            Assert.False(app.Ui(Function() frmRealTimeViewer.Visible OrElse frmMain.chkRealview.Checked))
+            app.Ui(Sub() frmMain.chkRealview.PerformClick())
             Assert.Equal(app.Ui(Function() New Point(CInt(frmMain.ClientRectangle.Width / 2) - 2, 0)), app.Ui(Function() frmRealTimeViewer.Location))
         Finally
-            app.Ui(Sub() frmMain.chkRealview.PerformClick())
+            app.Ui(Sub() frmRealTimeViewer.Close())
         End Try
     End Sub
 End Class
