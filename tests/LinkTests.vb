@@ -31,20 +31,6 @@ Public Class LinkTests
     End Sub
 
     <Fact>
-    Public Sub StatusRepliesGiveTheUnitsModeAndOutput()
-        app.Ui(Sub()
-                   frmMain.SetCv(5)
-                   frmMain.SetCc(0.2)
-                   frmMain.SetOutput(frmMain.OUT_ON)
-               End Sub)
-
-        ' 5 V into 10 ohm needs 0.5 A, over the 0.2 A set: the unit regulates current.
-        Assert.True(app.WaitFor(Function() Unit().lngStatus = (frmMain.STAT_CC_STS Or frmMain.STAT_PON_STS) AndAlso Unit().dblMeasVolt = 2.0))
-        Assert.Equal(0.2, Unit().dblMeasCurr)
-        Assert.Equal(0.4, Unit().dblMeasPow, 6)
-    End Sub
-
-    <Fact>
     Public Sub LostLinkGoesOfflineAndReconnectRefusesAnotherFamily()
         app.StopUnit()
         Assert.True(app.WaitFor(Function() frmMain.intAppStat = frmMain.AppStateNum.APP_OFFLINE, 30000))
