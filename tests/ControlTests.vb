@@ -214,10 +214,7 @@ Public Class ControlTests
         ' No unit answers at address 2: the link is lost and the list comes back.
         app.Ui(Sub() frmControl.cmbAddr.SelectedIndex = 1)
         Assert.False(app.Ui(Function() frmControl.cmbAddr.Enabled))
-        Assert.True(app.WaitFor(Function()
-                                    Console.WriteLine("DBG " & String.Join(",", frmMain.intAppStat, frmControl.cmbAddr.Enabled, frmControl.cmbAddr.SelectedIndex, frmMain.ToolStripStatusLabel1.Text, frmMain.thReconnect.ThreadState))
-                                    Return frmMain.intAppStat = AppStateNum.APP_OFFLINE AndAlso frmControl.cmbAddr.Enabled
-                                End Function, 20000))
+        Assert.True(app.WaitFor(Function() frmMain.intAppStat = AppStateNum.APP_OFFLINE AndAlso frmControl.cmbAddr.Enabled, 20000))
 
         app.Ui(Sub() frmControl.cmbAddr.SelectedIndex = 0)
         Assert.True(app.WaitOnline())
