@@ -105,11 +105,11 @@ Public Class ControlTests
         SetVI(5D, 1D)
         Press(Function() frmControl.btnOutOn)
 
-        Assert.True(app.WaitFor(Function() Near(Ps().dblMeasVolt, 5) AndAlso Near(Ps().dblMeasCurr, 0.5)))
+        Assert.True(app.WaitFor(Function() frmMonitor.lblVolt.Text = "5.00 V" AndAlso frmMonitor.lblCurr.Text = "0.500 A" AndAlso frmMonitor.lblMode.Text = "CV"))
         Assert.True(app.WaitFor(Function() frmControl.lblOutput.Text = "OUT ON" AndAlso Not frmControl.nudVolt.Enabled))
 
         Press(Function() frmControl.btnOutOff)
-        Assert.True(app.WaitFor(Function() Ps().dblMeasVolt = 0 AndAlso Ps().dblMeasCurr = 0))
+        Assert.True(app.WaitFor(Function() frmMonitor.lblVolt.Text = "0.00 V" AndAlso frmMonitor.lblCurr.Text = "0.000 A"))
         Assert.True(app.WaitFor(Function() frmControl.lblOutput.Text = "OUT OFF" AndAlso frmControl.nudVolt.Enabled))
     End Sub
 
@@ -148,8 +148,8 @@ Public Class ControlTests
         app.Ui(Sub() frmControl.txtVoltUp.Text = "4")
         Press(Function() frmControl.btnOutOn)
 
-        Assert.True(app.WaitFor(Function() Ps().intOutput = OUT_OFF AndAlso Ps().intOutputOld = OUT_OFF))
-        Assert.True(app.WaitFor(Function() Ps().dblMeasVolt = 0))
+        Assert.True(app.WaitFor(Function() frmMonitor.rtbLog.Text.Contains("電圧上限")))
+        Assert.True(app.WaitFor(Function() frmMonitor.lblOutput.Text = "OUT OFF" AndAlso frmMonitor.lblVolt.Text = "0.00 V"))
         Assert.Equal("4.00", app.Ui(Function() frmControl.txtVoltUp.Text))
     End Sub
 
@@ -159,11 +159,10 @@ Public Class ControlTests
         app.Ui(Sub() frmControl.txtOvp.Text = "3")
         Press(Function() frmControl.btnOutOn)
 
-        Assert.True(app.WaitFor(Function() (Ps().lngStatus And STAT_OVP_ALM) <> 0))
-        Assert.Equal(0.0, app.Ui(Function() Ps().dblMeasVolt))
+        Assert.True(app.WaitFor(Function() frmMonitor.lblAlarm.Text.Contains("OVP") AndAlso frmMonitor.lblVolt.Text = "0.00 V"))
 
         Press(Function() frmControl.btnAlmCle)
-        Assert.True(app.WaitFor(Function() (Ps().lngStatus And STAT_OVP_ALM) = 0))
+        Assert.True(app.WaitFor(Function() frmMonitor.lblAlarm.Text = ""))
     End Sub
 
     <Fact>
@@ -242,12 +241,13 @@ Public Class ControlTests
         TypeProgram("2")
         Press(Function() frmControl.btnStart)
 
+        ' The monitor follows the rows (2 V, the sweep towards 8 V, output off) and the loops.
         For lap As Integer = 1 To 2
-            Assert.True(app.WaitFor(Function() Near(Ps().dblMeasVolt, 2) AndAlso Near(Ps().dblMeasCurr, 0.2), 4000))
-            Assert.True(app.WaitFor(Function() Ps().dblMeasVolt > 2.5 AndAlso Ps().dblMeasVolt < 7.5, 5000))
+            Dim strLoop As String = "  ループ: " & lap.ToString
+            Assert.True(app.WaitFor(Function() frmMonitor.lblProg.Text = "行: 1" & strLoop AndAlso frmMonitor.lblVolt.Text = "2.00 V" AndAlso frmMonitor.lblCurr.Text = "0.200 A", 4000))
+            Assert.True(app.WaitFor(Function() frmMonitor.lblProg.Text = "行: 2" & strLoop AndAlso Ps().dblMeasVolt > 2.5 AndAlso Ps().dblMeasVolt < 7.5, 5000))
             Assert.True(app.WaitFor(Function() Ps().dblMeasVolt > 7.5, 6000))
-            Assert.True(app.WaitFor(Function() Ps().intOutput = OUT_OFF AndAlso Ps().dblMeasVolt = 0, 6000))
-            Assert.Equal(AppStateNum.APP_PROGRAM_RUN, State())
+            Assert.True(app.WaitFor(Function() frmMonitor.lblProg.Text = "行: 3" & strLoop AndAlso frmMonitor.lblOutput.Text = "OUT OFF" AndAlso frmMonitor.lblVolt.Text = "0.00 V", 6000))
         Next
 
         ' With chkProgStop checked the end switches the output off, and the buttons come back.
@@ -263,9 +263,9 @@ Public Class ControlTests
         Assert.True(app.WaitFor(Function() Near(Ps().dblMeasVolt, 2), 4000))
 
         Press(Function() frmControl.btnPause)
-        Assert.True(app.WaitFor(Function() frmMain.intAppStat = AppStateNum.APP_PROGRAM_PAUSE))
+        Assert.True(app.WaitFor(Function() frmMonitor.lblStat.Text = "一時停止"))
         Thread.Sleep(4000)
-        Assert.True(app.Ui(Function() Near(Ps().dblMeasVolt, 2) AndAlso frmControl.btnStart.Enabled))
+        Assert.True(app.Ui(Function() frmMonitor.lblProg.Text.StartsWith("行: 1 ") AndAlso frmMonitor.lblVolt.Text = "2.00 V" AndAlso frmControl.btnStart.Enabled))
 
         Press(Function() frmControl.btnStart)
         Assert.True(app.WaitFor(Function() frmMain.intAppStat = AppStateNum.APP_PROGRAM_RUN))
