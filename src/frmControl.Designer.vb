@@ -131,7 +131,6 @@ Partial Class frmControl
         Me.nudVolt.Name = "nudVolt"
         Me.nudVolt.Size = New System.Drawing.Size(100, 19)
         Me.nudVolt.TabIndex = 2
-        Me.nudVolt.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         '
         'lblCurr
         '
@@ -147,7 +146,6 @@ Partial Class frmControl
         Me.nudCurr.Name = "nudCurr"
         Me.nudCurr.Size = New System.Drawing.Size(100, 19)
         Me.nudCurr.TabIndex = 3
-        Me.nudCurr.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         '
         'lblOvp
         '
@@ -345,6 +343,7 @@ Partial Class frmControl
         '
         'colCtrl
         '
+        Me.colCtrl.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
         Me.colCtrl.HeaderText = "制御"
         Me.colCtrl.Items.AddRange(New Object() {"ステップ", "スイープ", "OUT OFF"})
         Me.colCtrl.Name = "colCtrl"
