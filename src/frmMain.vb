@@ -1349,6 +1349,8 @@ Public Class frmMain
             ' "VER1" must appear after the first character. A header starting with it, or lacking
             ' it, is rejected, though the grid has already been cleared by ProgramEditNew.
             If 0 >= ReadBuff.ToString.IndexOf("VER1") Then
+                frmControl.blnCheckCell = True
+                EndControlUpdate(frmControl.DataGridView1)
                 Return False
             End If
 
