@@ -358,9 +358,9 @@ Public Class ControlTests
         IO.File.WriteAllText(path, "プログラムデータファイル" & vbTab & "VER2" & vbCrLf & "44.00" & vbCrLf)
         Assert.False(CType(CallMain("OpenEditFile", path), Boolean))
         Assert.Equal("|||", Row(0))
-        ' OpenEditFile's early Return leaves blnCheckCell False (a slip in frmMain), which would
-        ' keep typed cells from being checked; set back here so the next test types normally.
-        app.Ui(Sub() frmControl.blnCheckCell = True)
+        ' After the refusal the grid still checks what is typed.
+        TypeRow(0, "2", "1", "3", "ステップ")
+        Assert.Equal("2.00|1.000|3.0|ステップ", Row(0))
     End Sub
 
     <Fact>
