@@ -364,7 +364,7 @@ Public Class frmMain
     ''' 51 slots, indices 0 to DEV_ADDR_MAX.
     ''' </summary>
     Private pspPS(DEV_ADDR_MAX) As PowerSupplyProperty
-    Private sbPsStatus As New Text.StringBuilder(64)
+    Friend sbPsStatus As New Text.StringBuilder(64)
     Private intDevAddr As Integer = 1
     Private prPrgData(PRG_ROW_SHOW_MAX - 1) As ProgramRow
     Private pmPrgManage As ProgramManage

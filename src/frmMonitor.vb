@@ -6,8 +6,6 @@ Public Class frmMonitor
     ''' fresh run). The display keeps the last elapsed time after a stop.
     ''' </summary>
     Public Sub MonitorRenewal(ByVal appStat As frmMain.AppStateNum, ByVal psp As frmMain.PowerSupplyProperty, ByVal pm As frmMain.ProgramManage, ByVal sw As Stopwatch)
-        Dim strAlarm As String = ""
-
         lblVolt.Text = psp.dblMeasVolt.ToString("F" & psp.intVolt_Digit.ToString) & " V"
         lblCurr.Text = psp.dblMeasCurr.ToString("F" & psp.intCurr_Digit.ToString) & " A"
         lblPow.Text = psp.dblMeasPow.ToString("F" & psp.intVolt_Digit.ToString) & " W"
@@ -20,10 +18,8 @@ Public Class frmMonitor
             lblMode.Text = "--"
         End If
 
-        If 0 < (psp.lngStatus And frmMain.STAT_OVP_ALM) Then strAlarm &= "OVP "
-        If 0 < (psp.lngStatus And frmMain.STAT_OCP_ALM) Then strAlarm &= "OCP "
-        If 0 < (psp.lngStatus And frmMain.STAT_OHP_ALM) Then strAlarm &= "OHP "
-        lblAlarm.Text = strAlarm
+        ' The alarm names DataAnalyze made from the same status reply.
+        lblAlarm.Text = frmMain.sbPsStatus.ToString
 
         If psp.intOutput = frmMain.OUT_ON Then
             lblOutput.Text = "OUT ON"
