@@ -495,5 +495,6 @@ Public Class frmControl
         btnStart.Enabled = True
         btnPause.Enabled = False
         btnStop.Enabled = False
+        frmMain.ProgCont_Enable_True()
     End Sub
 End Class

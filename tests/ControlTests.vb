@@ -244,7 +244,7 @@ Public Class ControlTests
         ' The monitor follows the rows (2 V, the sweep towards 8 V, output off) and the loops.
         For lap As Integer = 1 To 2
             Dim strLoop As String = "  ループ: " & lap.ToString
-            Assert.True(app.WaitFor(Function() frmMonitor.lblProg.Text = "行: 1" & strLoop AndAlso frmMonitor.lblVolt.Text = "2.00 V" AndAlso frmMonitor.lblCurr.Text = "0.200 A", 4000))
+            Assert.True(app.WaitFor(Function() frmMonitor.lblProg.Text = "行: 1" & strLoop AndAlso frmMonitor.lblVolt.Text = "2.00 V" AndAlso frmMonitor.lblCurr.Text = "0.200 A" AndAlso frmControl.DataGridView1.ReadOnly AndAlso Not frmMain.tsmiOpen.Enabled, 4000))
             Assert.True(app.WaitFor(Function() frmMonitor.lblProg.Text = "行: 2" & strLoop AndAlso Ps().dblMeasVolt > 2.5 AndAlso Ps().dblMeasVolt < 7.5, 5000))
             Assert.True(app.WaitFor(Function() Ps().dblMeasVolt > 7.5, 6000))
             Assert.True(app.WaitFor(Function() frmMonitor.lblProg.Text = "行: 3" & strLoop AndAlso frmMonitor.lblOutput.Text = "OUT OFF" AndAlso frmMonitor.lblVolt.Text = "0.00 V", 6000))
@@ -254,6 +254,10 @@ Public Class ControlTests
         Assert.True(app.WaitFor(Function() frmMain.intAppStat = AppStateNum.APP_PROGRAM_STOP, 4000))
         Assert.True(app.WaitFor(Function() frmControl.btnStart.Enabled AndAlso Not frmControl.btnStop.Enabled))
         Assert.Equal(OUT_OFF, app.Ui(Function() Ps().intOutput))
+
+        ' Editing, locked while the program ran, is handed back (issue 12).
+        Assert.True(app.Ui(Function() Not frmControl.DataGridView1.ReadOnly AndAlso frmControl.txtPrgLoop.Enabled AndAlso frmControl.cmbPrgMode.Enabled AndAlso frmControl.cmbAddr.Enabled))
+        Assert.True(app.Ui(Function() frmMain.tsmiNew.Enabled AndAlso frmMain.tsmiOpen.Enabled AndAlso frmMain.tsmiSave.Enabled AndAlso frmMain.tsmiImport.Enabled))
     End Sub
 
     <Fact>
