@@ -1878,12 +1878,13 @@ Public Class frmMain
         End If
 
         'Initialize Interface
+        ' On the UI thread: the routines set the status label and may show a message.
         Select Case (cpConfig.intInterface)
             Case IF_RS232C
-                SerialPort_Initialize(cpConfig.strComName, cpConfig.intComRate, cpConfig.intComParity)
+                Me.Invoke(New Action(Of String, Integer, Integer)(AddressOf SerialPort_Initialize), cpConfig.strComName, cpConfig.intComRate, cpConfig.intComParity)
 
             Case IF_TCPIP
-                TcpClient_Initialize(cpConfig.strHostIp, cpConfig.intHostPort)
+                Me.Invoke(New Action(Of String, Integer)(AddressOf TcpClient_Initialize), cpConfig.strHostIp, cpConfig.intHostPort)
         End Select
 
 

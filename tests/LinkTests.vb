@@ -41,8 +41,15 @@ Public Class LinkTests
         Assert.Contains("KXシリーズ専用", app.CloseMessage(ms:=15000))
         Assert.Equal(frmMain.AppStateNum.APP_OFFLINE, app.Ui(Function() frmMain.intAppStat))
 
+        ' Reconnect runs on its own thread; the status bar is still only set on the UI thread.
+        Dim main As frmMain = app.Ui(Function() frmMain)
+        Dim blnOffThread As Boolean = False
+        Dim handler As New EventHandler(Sub() blnOffThread = blnOffThread OrElse main.InvokeRequired)
+        app.Ui(Sub() AddHandler main.ToolStripStatusLabel1.TextChanged, handler)
         app.StartUnit("KX-100", "L", 10)
         app.Reconnect()
         Assert.True(app.WaitOnline())
+        app.Ui(Sub() RemoveHandler main.ToolStripStatusLabel1.TextChanged, handler)
+        Assert.False(blnOffThread)
     End Sub
 End Class
