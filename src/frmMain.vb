@@ -2717,7 +2717,7 @@ Public Class frmMain
                             If pmPrgManage.pcProgramCtrl = ProgramCtrlNum.CTRL_START Then
                                 intAppStat = AppStateNum.APP_PROGRAM_RUN
 
-                            ElseIf blnAckOff Then
+                            ElseIf pmPrgManage.pcProgramCtrl = ProgramCtrlNum.CTRL_STOP Then
                                 pmPrgManage.pcProgramCtrl = ProgramCtrlNum.CTRL_NONE
 
                                 intAppStat = AppStateNum.APP_PROGRAM_STOP
@@ -2726,7 +2726,8 @@ Public Class frmMain
                                 pmPrgManage.pcProgramCtrl = ProgramCtrlNum.CTRL_NONE
                             End If
                         ' One pass may handle PAUSE or STOP and then still reach the START check
-                        ' below, because the checks are not exclusive.
+                        ' below, because the checks are not exclusive; the row step then runs
+                        ' only while the state is still RUN.
                         Case AppStateNum.APP_PROGRAM_RUN
                             If pmPrgManage.pcProgramCtrl = ProgramCtrlNum.CTRL_PAUSE Then
                                 pmPrgManage.pcProgramCtrl = ProgramCtrlNum.CTRL_NONE
@@ -2745,7 +2746,7 @@ Public Class frmMain
 
                                 'プログラムデータ初回実行プロシージャ
                                 ProgramRunOnce()
-                            Else
+                            ElseIf intAppStat = AppStateNum.APP_PROGRAM_RUN Then
                                 ProgramRun()
                             End If
                         Case AppStateNum.APP_PROGRAM_PAUSE
