@@ -1671,6 +1671,8 @@ Public Class frmMain
                     Do
                         ' Reset before the send: a reply handled before the wait below still ends it.
                         receiveDone.Reset()
+                        ' FormClosed sets OFFLINE before its Set, so a Set this Reset erased is seen here.
+                        If AppStateNum.APP_OFFLINE = Me.intAppStat Then Return
                         '送信
                         Select Case cpConfig.intInterface
                             Case IF_RS232C
