@@ -713,7 +713,7 @@ Public Class frmMain
                 e.Cancel = True
             End If
         Else
-            If pspPS(intDevAddr).intOutputOld = 1 Then
+            If pspPS(intDevAddr).intOutputOld = OUT_ON Then
                 If MessageBox.Show("現在、電源装置が『OUT ON』です。" & vbCrLf & "『OUT ON』継続で、終了しますか？", Me.GetType.Assembly.GetName.Name, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) <> Windows.Forms.DialogResult.Yes Then
                     e.Cancel = True
                 End If
@@ -801,8 +801,8 @@ Public Class frmMain
         pspPS(intDevAddr).dblOvp = 0
         pspPS(intDevAddr).dblOcp = 0
         pspPS(intDevAddr).dblDeltaR = 0
-        pspPS(intDevAddr).intOutput = 0
-        pspPS(intDevAddr).intOutputOld = 0
+        pspPS(intDevAddr).intOutput = OUT_OFF
+        pspPS(intDevAddr).intOutputOld = OUT_OFF
         pspPS(intDevAddr).intOutMode = 0
 
         pspPS(intDevAddr).intVolt_Digit = 3
@@ -959,7 +959,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub ConnectCallback(ByVal ar As System.IAsyncResult)
         If (sockClient.Connected) Then
-            sockClient.BeginReceive(soClientRcv.bytBuff, 0, 1024, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, soClientRcv)
+            sockClient.BeginReceive(soClientRcv.bytBuff, 0, StateObject.buffsize, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, soClientRcv)
         End If
     End Sub
 
@@ -976,7 +976,7 @@ Public Class frmMain
 
             'ヌルを返したときはなにもしない
             If str = vbNullChar Then
-                sockClient.BeginReceive(soClientRcv.bytBuff, 0, 1024, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, sockClient)
+                sockClient.BeginReceive(soClientRcv.bytBuff, 0, StateObject.buffsize, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, sockClient)
                 Return
             End If
 
@@ -990,12 +990,12 @@ Public Class frmMain
                     lngCount = (lngCount + 1)
                 Loop
                 soClientRcv.sb.Length = 0
-                sockClient.BeginReceive(soClientRcv.bytBuff, 0, 1024, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, sockClient)
+                sockClient.BeginReceive(soClientRcv.bytBuff, 0, StateObject.buffsize, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, sockClient)
             Else
                 '分割対策処理
                 soClientRcv.sb.Length = 0
                 ' The next receive is posted before the data is dispatched.
-                sockClient.BeginReceive(soClientRcv.bytBuff, 0, 1024, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, sockClient)
+                sockClient.BeginReceive(soClientRcv.bytBuff, 0, StateObject.buffsize, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, sockClient)
                 BeginInvoke(func, str)
             End If
         Catch ex As Exception
@@ -2386,12 +2386,12 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' A sweep row (intCtrl 2 = PRG_SWEEP) on a slew-capable unit is mid-ramp. Pinning the setpoint
+    ''' A sweep row (PRG_SWEEP) on a slew-capable unit is mid-ramp. Pinning the setpoint
     ''' to the measured value holds the output where it is instead of letting the ramp finish.
     ''' </summary>
     Private Sub ProgramRunToPause()
         swProgram.Stop()
-        If (2 = prPrgData(pmPrgManage.intIndex).intCtrl) Then
+        If (PRG_SWEEP = prPrgData(pmPrgManage.intIndex).intCtrl) Then
             If pspPS(intDevAddr).blnSlew_Ena = True Then
                 If (MODE_CV = pmPrgManage.intMode) Then
                     EnqueSend("OV" & pspPS(intDevAddr).dblMeasVolt.ToString("F" & pspPS(intDevAddr).intVolt_Digit.ToString), SendStateNum.WAIT_ACK)
@@ -2410,7 +2410,7 @@ Public Class frmMain
     Private Sub ProgramRunToStop()
 
         swProgram.Reset()
-        If (2 = prPrgData(pmPrgManage.intIndex).intCtrl) Then
+        If (PRG_SWEEP = prPrgData(pmPrgManage.intIndex).intCtrl) Then
             If pspPS(intDevAddr).blnSlew_Ena = True Then
                 If (MODE_CV = pmPrgManage.intMode) Then
                     EnqueSend("OV" & pspPS(intDevAddr).dblMeasVolt.ToString("F" & pspPS(intDevAddr).intVolt_Digit.ToString), SendStateNum.WAIT_ACK)
@@ -2506,7 +2506,7 @@ Public Class frmMain
             ' Only a sweep row on a unit without slew support is stepped in software. The > 95 ms
             ' test, with the 10 ms loop, gives steps about every 100 ms.
             If pspPS(intDevAddr).blnSlew_Ena = False Then
-                If (prPrgData(pmPrgManage.intIndex).intCtrl = 2) Then
+                If (prPrgData(pmPrgManage.intIndex).intCtrl = PRG_SWEEP) Then
                     If 95 < (swProgram.ElapsedMilliseconds - pmPrgManage.lngLap) Then
                         ProgramControlSweep(prPrgData(pmPrgManage.intIndex))
                         pmPrgManage.lngLap = swProgram.ElapsedMilliseconds
@@ -2622,7 +2622,7 @@ Public Class frmMain
             If Not (blnControl_Ena) Then
                 ' A program whose first row is PRG_OFF starts with output off, so monitoring is
                 ' started here. Its stopwatch restarts only if output was off.
-                If frmControl.prCtrl(0).intCtrl = 0 Then
+                If frmControl.prCtrl(0).intCtrl = PRG_OFF Then
                     If pspPS(intDevAddr).intOutputOld = OUT_OFF Then
                         seStopEvent.swElapsedTime.Reset()
                         seStopEvent.swElapsedTime.Start()
@@ -2875,19 +2875,19 @@ Public Class frmMain
 
         prPrgData(0).dblVolt = 10
         prPrgData(0).dblCurr = 42
-        prPrgData(0).intCtrl = 2
+        prPrgData(0).intCtrl = PRG_SWEEP
         prPrgData(0).dblTime = 5
         prPrgData(1).dblVolt = 0
         prPrgData(1).dblCurr = 42
-        prPrgData(1).intCtrl = 1
+        prPrgData(1).intCtrl = PRG_STEP
         prPrgData(1).dblTime = 5
         prPrgData(2).dblVolt = 10
         prPrgData(2).dblCurr = 42
-        prPrgData(2).intCtrl = 2
+        prPrgData(2).intCtrl = PRG_SWEEP
         prPrgData(2).dblTime = 5
         prPrgData(3).dblVolt = 0
         prPrgData(3).dblCurr = 42
-        prPrgData(3).intCtrl = 1
+        prPrgData(3).intCtrl = PRG_STEP
         prPrgData(3).dblTime = 5
 
         pmPrgManage.intIndex = 0
