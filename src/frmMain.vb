@@ -369,7 +369,7 @@ Public Class frmMain
     Private prPrgData(PRG_ROW_SHOW_MAX - 1) As ProgramRow
     Private pmPrgManage As ProgramManage
 
-    Private tmMagange As TimeManager
+    Private tmManage As TimeManager
 
     Public intAppStat As AppStateNum = AppStateNum.APP_INIT
 
@@ -617,7 +617,7 @@ Public Class frmMain
         Me.Timer.Enabled = True
 
         'ManagerVarInit
-        tmMagange.lngMeas = 0
+        tmManage.lngMeas = 0
         mfLogData.blnInitDone = False
 
         pmPrgManage.pcProgramCtrl = ProgramCtrlNum.CTRL_NONE
@@ -1055,7 +1055,7 @@ Public Class frmMain
         Catch ex As Exception
         End Try
 
-        tmMagange.lngTmo = 0
+        tmManage.lngTmo = 0
         receiveDone.Set()
     End Sub
 
@@ -1720,12 +1720,12 @@ Public Class frmMain
                         If ssnStat = SendStateNum.REQ_IDN Then
                             blnRcvTimeOut = False
 
-                            tmMagange.lngTmo = TIM_TMO_ADDR
+                            tmManage.lngTmo = TIM_TMO_ADDR
 
                         Else
                             blnRcvTimeOut = False
 
-                            tmMagange.lngTmo = SW_MANU_SWEEP
+                            tmManage.lngTmo = SW_MANU_SWEEP
                         End If
 
                         ' Only a Set issued after the Reset before the send ends the wait. Timer_Tick
@@ -1920,7 +1920,7 @@ Public Class frmMain
         Timer.Enabled = True
 
         '変数初期化
-        tmMagange.lngMeas = 0
+        tmManage.lngMeas = 0
 
         'プログラム制御部状態制御変数初期化
         Me.pmPrgManage.pcProgramCtrl = ProgramCtrlNum.CTRL_NONE
@@ -2552,12 +2552,12 @@ Public Class frmMain
         swMainTimer.Start()
 
         '受信タイムアウト検出
-        If 0 < tmMagange.lngTmo Then
+        If 0 < tmManage.lngTmo Then
             ' lngTmo is in ticks of this timer. Reaching 0 sets blnRcvTimeOut and releases
             ' DataSend.
-            tmMagange.lngTmo = tmMagange.lngTmo - 1
+            tmManage.lngTmo = tmManage.lngTmo - 1
 
-            If tmMagange.lngTmo <= 0 Then
+            If tmManage.lngTmo <= 0 Then
                 blnRcvTimeOut = True
                 receiveDone.Set()
             End If
@@ -2676,11 +2676,11 @@ Public Class frmMain
         End If
 
         'デバッグ表示更新
-        If 50 < tmMagange.lngDebug Then
-            tmMagange.lngDebug = 0
+        If 50 < tmManage.lngDebug Then
+            tmManage.lngDebug = 0
             frmDebug.RenewalTextBox()
         Else
-            tmMagange.lngDebug = tmMagange.lngDebug + 1
+            tmManage.lngDebug = tmManage.lngDebug + 1
         End If
 
         ' Duration of this tick in ms, read by TP06.
