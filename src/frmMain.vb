@@ -915,7 +915,7 @@ Public Class frmMain
     Private Sub SerialPort_DataReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles SerialPort.DataReceived
         Try
             Dim func As New DataAnalyzeDelegate(AddressOf DataAnalyze)
-            Dim lngCount As Integer = 0
+            Dim intCount As Integer = 0
             Dim str As String = sbRcvData.SetData(SerialPort.ReadExisting)
 
             'ヌルを返したときはなにもしない
@@ -926,11 +926,11 @@ Public Class frmMain
                     BeginInvoke(func, str)
                     ' At most 11 pieces are dispatched per event. The loop stops early on
                     ' vbNullChar or a bare line terminator.
-                    If 10 <= lngCount Then Exit Do
+                    If 10 <= intCount Then Exit Do
 
                     str = sbRcvData.SetData("")
                     If (str = vbNullChar) OrElse (str = vbLf) OrElse (str = vbCr) OrElse (str = vbCrLf) Then Exit Do
-                    lngCount = (lngCount + 1)
+                    intCount = (intCount + 1)
                 Loop
             Else
                 '分割対策処理
@@ -971,7 +971,7 @@ Public Class frmMain
             ' A peer that closed the link reads 0 bytes: the chain of receives ends there too.
             If intRcvNum = 0 Then Return
             Dim func As New DataAnalyzeDelegate(AddressOf DataAnalyze)
-            Dim lngCount As Integer = 0
+            Dim intCount As Integer = 0
             Dim str As String = sbRcvData.SetData(System.Text.Encoding.ASCII.GetString(soClientRcv.bytBuff, 0, intRcvNum))
 
             'ヌルを返したときはなにもしない
@@ -983,11 +983,11 @@ Public Class frmMain
             If (0 < (sbRcvData.Length)) Then
                 Do
                     BeginInvoke(func, str)
-                    If 10 <= lngCount Then Exit Do
+                    If 10 <= intCount Then Exit Do
 
                     str = sbRcvData.SetData("")
                     If (str = vbNullChar) OrElse (str = vbLf) OrElse (str = vbCr) OrElse (str = vbCrLf) Then Exit Do
-                    lngCount = (lngCount + 1)
+                    intCount = (intCount + 1)
                 Loop
                 soClientRcv.sb.Length = 0
                 sockClient.BeginReceive(soClientRcv.bytBuff, 0, StateObject.buffsize, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, sockClient)
@@ -1083,16 +1083,16 @@ Public Class frmMain
         Dim strComma As String = ","
         Dim strTitle As String
         Dim swFileWriter As IO.StreamWriter = Nothing
-        Dim newYear As Boolean = True
+        Dim blnNewFile As Boolean = True
         Dim ElapsedTime As TimeSpan
-        Dim sbHeader As New Text.StringBuilder(1024)
-        Dim sbBody As New Text.StringBuilder(1024)
+        Dim sbFileName As New Text.StringBuilder(1024)
+        Dim sbFilePath As New Text.StringBuilder(1024)
         Dim sbData As New Text.StringBuilder(1024)
         Dim sbMode As New Text.StringBuilder(32)
 
         ' Both names refer to one StringBuilder, so the current file path survives in strfilepath
         ' across thread restarts.
-        sbBody = strfilepath
+        sbFilePath = strfilepath
 
         strTitle = "時刻,経過時間,アドレス,計測電圧,計測電流,計測電力,CVCC,状態,"
 
@@ -1112,7 +1112,7 @@ Public Class frmMain
                         End If
 
                         If 0 = mfLogData.lngCount Then
-                            newYear = True
+                            blnNewFile = True
                         End If
 
                         ' After 65000 rows the next sample opens a new file: row 65001 goes to
@@ -1121,7 +1121,7 @@ Public Class frmMain
                         If mfLogData.lngCount < MEAS_COUNT_MAX Then
                             mfLogData.lngCount = mfLogData.lngCount + 1
                         Else
-                            newYear = True
+                            blnNewFile = True
                             mfLogData.lngCount = 1
                             '65000までカウントしたら、インデックスをカウント
                             If mfLogData.intFileIndex < 9999 Then
@@ -1136,23 +1136,23 @@ Public Class frmMain
                         ' The previous file is made writable before the path switches. The name
                         ' follows the pattern yyyyMMdd_HHmmss_0001.csv from dtStartDate and the
                         ' index.
-                        If newYear Then
-                            If IO.File.Exists(sbBody.ToString) Then
-                                fileAttribute = IO.File.GetAttributes(sbBody.ToString)
+                        If blnNewFile Then
+                            If IO.File.Exists(sbFilePath.ToString) Then
+                                fileAttribute = IO.File.GetAttributes(sbFilePath.ToString)
                                 fileAttribute = fileAttribute And (Not IO.FileAttributes.ReadOnly)
-                                IO.File.SetAttributes(sbBody.ToString, fileAttribute)
+                                IO.File.SetAttributes(sbFilePath.ToString, fileAttribute)
                             End If
 
-                            sbHeader.Clear()
-                            sbHeader.Append(mfLogData.dtStartDate.ToString("yyyyMMdd_HHmmss_"))
-                            sbHeader.Append(mfLogData.intFileIndex.ToString("0000"))
-                            sbHeader.Append(".csv")
+                            sbFileName.Clear()
+                            sbFileName.Append(mfLogData.dtStartDate.ToString("yyyyMMdd_HHmmss_"))
+                            sbFileName.Append(mfLogData.intFileIndex.ToString("0000"))
+                            sbFileName.Append(".csv")
 
-                            sbBody.Clear()
-                            sbBody.Append(cpConfig.strFilePath)
-                            sbBody.Append("\")
-                            sbBody.Append(sbHeader.ToString)
-                            strfilepath = sbBody
+                            sbFilePath.Clear()
+                            sbFilePath.Append(cpConfig.strFilePath)
+                            sbFilePath.Append("\")
+                            sbFilePath.Append(sbFileName.ToString)
+                            strfilepath = sbFilePath
                         End If
 
                         sbMode.Clear()
@@ -1196,31 +1196,31 @@ Public Class frmMain
                         ' Each row opens, appends and closes the file, so every row is on disk at
                         ' once. The file is kept read-only between rows, so that flag is cleared
                         ' before appending.
-                        If IO.File.Exists(sbBody.ToString) Then
-                            fileAttribute = IO.File.GetAttributes(sbBody.ToString)
+                        If IO.File.Exists(sbFilePath.ToString) Then
+                            fileAttribute = IO.File.GetAttributes(sbFilePath.ToString)
                             fileAttribute = fileAttribute And (Not IO.FileAttributes.ReadOnly)
-                            IO.File.SetAttributes(sbBody.ToString, fileAttribute)
+                            IO.File.SetAttributes(sbFilePath.ToString, fileAttribute)
                         End If
 
-                        swFileWriter = New IO.StreamWriter(sbBody.ToString, True, System.Text.Encoding.UTF8)
+                        swFileWriter = New IO.StreamWriter(sbFilePath.ToString, True, System.Text.Encoding.UTF8)
                         ' The title line is written only as the first row of a new file.
-                        If newYear Then swFileWriter.WriteLine(strTitle)
+                        If blnNewFile Then swFileWriter.WriteLine(strTitle)
                         swFileWriter.WriteLine(sbData.ToString)
                         swFileWriter.Close()
                         swFileWriter.Dispose()
                         fileAttribute = fileAttribute Or IO.FileAttributes.ReadOnly
-                        IO.File.SetAttributes(sbBody.ToString, fileAttribute)
-                        newYear = False
+                        IO.File.SetAttributes(sbFilePath.ToString, fileAttribute)
+                        blnNewFile = False
                     Loop
                 Catch ex As Exception
                 End Try
             Loop
         Finally
             ' Leaves the last file writable when the thread ends.
-            If IO.File.Exists(sbBody.ToString) Then
-                fileAttribute = IO.File.GetAttributes(sbBody.ToString)
+            If IO.File.Exists(sbFilePath.ToString) Then
+                fileAttribute = IO.File.GetAttributes(sbFilePath.ToString)
                 fileAttribute = fileAttribute And (Not IO.FileAttributes.ReadOnly)
-                IO.File.SetAttributes(sbBody.ToString, fileAttribute)
+                IO.File.SetAttributes(sbFilePath.ToString, fileAttribute)
             End If
             If Not (swFileWriter Is Nothing) Then
                 swFileWriter.Close()
@@ -1318,10 +1318,10 @@ Public Class frmMain
         Dim sr As System.IO.StreamReader = Nothing
         Dim start As Integer
         Dim separat As Integer
-        Dim text As Integer
+        Dim intLength As Integer
         Dim demarca As String = ""
         Dim ReadBuff As New System.Text.StringBuilder(1024)
-        Dim SW As New System.Text.StringBuilder(1024)
+        Dim sbCell As New System.Text.StringBuilder(1024)
         Dim index As Integer
 
         demarca = vbTab
@@ -1471,17 +1471,17 @@ Public Class frmMain
                 start = separat + 1
                 ' The fourth cell is everything after the third tab. It is matched by substring to
                 ' one of three labels, and anything else clears the cell.
-                text = ReadBuff.ToString.Length
+                intLength = ReadBuff.ToString.Length
 
-                If 0 < text Then
-                    SW.Clear()
-                    SW.Append(ReadBuff.ToString.Substring(start, text - start))
+                If 0 < intLength Then
+                    sbCell.Clear()
+                    sbCell.Append(ReadBuff.ToString.Substring(start, intLength - start))
 
-                    If ((SW.ToString.IndexOf("ステップ")) >= 0) Then
+                    If ((sbCell.ToString.IndexOf("ステップ")) >= 0) Then
                         frmControl.DataGridCol3(index) = "ステップ"
-                    ElseIf ((SW.ToString.IndexOf("スイープ")) >= 0) Then
+                    ElseIf ((sbCell.ToString.IndexOf("スイープ")) >= 0) Then
                         frmControl.DataGridCol3(index) = "スイープ"
-                    ElseIf ((SW.ToString.IndexOf("OUT OFF")) >= 0) Then
+                    ElseIf ((sbCell.ToString.IndexOf("OUT OFF")) >= 0) Then
                         frmControl.DataGridCol3(index) = "OUT OFF"
                     Else
                         frmControl.DataGridCol3(index) = Nothing
@@ -1637,7 +1637,7 @@ Public Class frmMain
         Dim req As SendReq = Nothing
         Dim blnResDq As Boolean 'キュー解析成功判定用変数
         Dim LocalStr As String
-        Dim brckup As String = ""
+        Dim strBackup As String = ""
 
         Try
             Do
@@ -1749,9 +1749,9 @@ Public Class frmMain
 
                                 If ssnStat = SendStateNum.REQ_IDN Then
                                     If intRetry = SEND_RETRY_MAX - 1 Then
-                                        brckup = LocalStr
+                                        strBackup = LocalStr
                                     Else
-                                        LocalStr = brckup
+                                        LocalStr = strBackup
                                     End If
                                 End If
                             End If
@@ -2697,7 +2697,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub ControlManager()
         Dim last As Boolean
-        Dim brckup As Integer
+        Dim intOvershoot As Integer
         Dim swTimeCount As Stopwatch
 
         Try
@@ -2767,14 +2767,14 @@ Public Class frmMain
                     End Select
                 End If
 
-                ' brckup carries the overshoot of the last period so the average stays at
-                ' TIM_MEAS. For example, if the poll fires at 104 ms, brckup is 4 and the next one
-                ' fires once 95 ms have passed. If a pass runs more than 100 ms late, the
+                ' intOvershoot carries the last period's overshoot so the average stays at
+                ' TIM_MEAS. For example, if the poll fires at 104 ms, intOvershoot is 4 and the next
+                ' one fires once 95 ms have passed. If a pass runs more than 100 ms late, the
                 ' threshold goes negative and the next pass polls at once.
                 If (AppStateNum.APP_INIT <> intAppStat) AndAlso _
-                   ((TIM_MEAS - brckup - 1) <= CInt(swTimeCount.ElapsedMilliseconds)) Then
+                   ((TIM_MEAS - intOvershoot - 1) <= CInt(swTimeCount.ElapsedMilliseconds)) Then
                     '100ms毎に状態確認
-                    brckup = CInt(swTimeCount.ElapsedMilliseconds) - TIM_MEAS
+                    intOvershoot = CInt(swTimeCount.ElapsedMilliseconds) - TIM_MEAS
                     swTimeCount.Reset()
                     swTimeCount.Start()
                     ' Without sequence mode, the polls alternate TK5 and TK4, each once per 200
@@ -3269,10 +3269,10 @@ Public Class frmMain
         ofd.FilterIndex = 1
         ofd.Title = "測定データを開く"
         ofd.RestoreDirectory = True
-        Dim resuld As DialogResult = ofd.ShowDialog()
+        Dim result As DialogResult = ofd.ShowDialog()
 
         'OKボタンがクリックされたとき、選択されたファイルを読み込む。
-        If resuld = DialogResult.OK Then
+        If result = DialogResult.OK Then
             Dim f As New frmImport
             f.FilePath = ofd.FileName
             f.ShowDialog(Me)
