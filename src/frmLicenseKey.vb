@@ -40,7 +40,7 @@ Public Class frmLicenseKey
         My.Settings.Build = DateTime.Now.ToString("yyyy/MM/dd")
         My.Settings.Save()
 
-        ' frmMain holds the key as Form1_Load reads it; its close guard looks at it.
+        ' frmMain holds the key as frmMain_Load reads it; its close guard looks at it.
         frmMain.GetConfig(cp)
         cp.strLicenseKey = My.Settings.LicenseKey
         cp.strHddLabel = My.Settings.Label

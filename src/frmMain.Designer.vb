@@ -38,11 +38,11 @@ Partial Class frmMain
         Me.tsmiOption = New System.Windows.Forms.ToolStripMenuItem()
         Me.tsmiConfig = New System.Windows.Forms.ToolStripMenuItem()
         Me.tsmiWindow = New System.Windows.Forms.ToolStripMenuItem()
-        Me.chkMontor = New System.Windows.Forms.ToolStripMenuItem()
+        Me.chkMonitor = New System.Windows.Forms.ToolStripMenuItem()
         Me.chkControl = New System.Windows.Forms.ToolStripMenuItem()
         Me.chkProgview = New System.Windows.Forms.ToolStripMenuItem()
         Me.chkRealview = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.tsmiFreeCmd = New System.Windows.Forms.ToolStripMenuItem()
         Me.DefaultLocation = New System.Windows.Forms.ToolStripMenuItem()
         Me.tsmiHelp = New System.Windows.Forms.ToolStripMenuItem()
         Me.tsmiManual = New System.Windows.Forms.ToolStripMenuItem()
@@ -136,19 +136,19 @@ Partial Class frmMain
         '
         'tsmiWindow
         '
-        Me.tsmiWindow.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.chkMontor, Me.chkControl, Me.chkProgview, Me.chkRealview, Me.ToolStripMenuItem1, Me.DefaultLocation})
+        Me.tsmiWindow.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.chkMonitor, Me.chkControl, Me.chkProgview, Me.chkRealview, Me.tsmiFreeCmd, Me.DefaultLocation})
         Me.tsmiWindow.Name = "tsmiWindow"
         Me.tsmiWindow.Size = New System.Drawing.Size(102, 22)
         Me.tsmiWindow.Text = "ウィンドウ(&W)"
         '
-        'chkMontor
+        'chkMonitor
         '
-        Me.chkMontor.Checked = True
-        Me.chkMontor.CheckOnClick = True
-        Me.chkMontor.CheckState = System.Windows.Forms.CheckState.Checked
-        Me.chkMontor.Name = "chkMontor"
-        Me.chkMontor.Size = New System.Drawing.Size(229, 22)
-        Me.chkMontor.Text = "モニター"
+        Me.chkMonitor.Checked = True
+        Me.chkMonitor.CheckOnClick = True
+        Me.chkMonitor.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.chkMonitor.Name = "chkMonitor"
+        Me.chkMonitor.Size = New System.Drawing.Size(229, 22)
+        Me.chkMonitor.Text = "モニター"
         '
         'chkControl
         '
@@ -174,11 +174,11 @@ Partial Class frmMain
         Me.chkRealview.Size = New System.Drawing.Size(229, 22)
         Me.chkRealview.Text = "リアルタイムビューア"
         '
-        'ToolStripMenuItem1
+        'tsmiFreeCmd
         '
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(229, 22)
-        Me.ToolStripMenuItem1.Text = "コマンドライン"
+        Me.tsmiFreeCmd.Name = "tsmiFreeCmd"
+        Me.tsmiFreeCmd.Size = New System.Drawing.Size(229, 22)
+        Me.tsmiFreeCmd.Text = "コマンドライン"
         '
         'DefaultLocation
         '
@@ -242,11 +242,11 @@ Partial Class frmMain
     Friend WithEvents tsmiSave As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsmiQuit As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsmiAbout As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents chkMontor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents chkMonitor As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents chkControl As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents chkRealview As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents chkProgview As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmiFreeCmd As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsmiManual As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DefaultLocation As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsmiConfig As System.Windows.Forms.ToolStripMenuItem

@@ -423,7 +423,7 @@ Public Class frmMain
 
 
     '-----------------------------------------------------------------------
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = APP_NAME & "(新規作成)"
 
         If (System.Threading.Thread.CurrentThread.Name Is Nothing) Then
@@ -695,11 +695,11 @@ Public Class frmMain
         End If
     End Sub
 
-    Public Sub FWUpdata_Enabled_True()
+    Public Sub FWUpdate_Enabled_True()
     End Sub
 
     'Form Closing function
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub frmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' Closing is refused while the unit is still being identified. Without a license key no
         ' worker runs, so closing is allowed.
         If intAppStat = AppStateNum.APP_INIT And cpConfig.strLicenseKey <> "" Then
@@ -744,7 +744,7 @@ Public Class frmMain
     ''' Shutdown order matters. APP_OFFLINE is set first so every worker loop exits, then the port
     ''' is closed, then each wait is released so the joins can return.
     ''' </summary>
-    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         If AppStateNum.APP_OFFLINE <> Me.intAppStat Then
             Me.intAppStat = AppStateNum.APP_OFFLINE
 
@@ -3084,18 +3084,18 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub chkMontor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkMontor.Click
+    Private Sub chkMonitor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkMonitor.Click
 
-        If chkMontor.CheckState = CheckState.Checked Then
+        If chkMonitor.CheckState = CheckState.Checked Then
 
-            chkMontor.Checked = True
+            chkMonitor.Checked = True
             'モニター表示
             frmMonitor.MdiParent = Me
             frmMonitor.Show()
 
             frmMonitor.Location = My.Settings.frmMonitorLocation
         Else
-            chkMontor.Checked = False
+            chkMonitor.Checked = False
             If frmMonitor.WindowState <> FormWindowState.Minimized Then
                 My.Settings.Item("frmMonitorLocation") = frmMonitor.Location
                 My.Settings.Save()
@@ -3131,7 +3131,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiManual.Click
+    Private Sub tsmiManual_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiManual.Click
         Dim procStartInfo As New ProcessStartInfo()
         Dim procVExp As New Process()
         Dim regkey32 As Microsoft.Win32.RegistryKey
@@ -3174,15 +3174,15 @@ Public Class frmMain
         End Try
     End Sub
 
-    Private Sub FW_Updataer_Boot(ByVal FilePass As String)
+    Private Sub FW_Updater_Boot(ByVal FilePath As String)
         Dim procStartInfo As New ProcessStartInfo()
         Dim procVExp As New Process()
         Dim fname As String
         Dim currentPath As String
 
         currentPath = System.IO.Directory.GetCurrentDirectory()
-        ' FilePass is appended as is, so it must start with a backslash.
-        fname = currentPath & FilePass
+        ' FilePath is appended as is, so it must start with a backslash.
+        fname = currentPath & FilePath
 
         Try
             '同一ポート対応
@@ -3236,12 +3236,12 @@ Public Class frmMain
         Me.Close()
     End Sub
 
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
+    Private Sub tsmiFreeCmd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiFreeCmd.Click
         frmFreeCmd.MdiParent = Me
         frmFreeCmd.Show()
     End Sub
 
-    Private Sub DGB_IntervalDump()
+    Private Sub DBG_IntervalDump()
         Me.swDebugTimer.Reset()
         Me.swDebugTimer.Start()
     End Sub

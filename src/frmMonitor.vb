@@ -77,7 +77,7 @@ Public Class frmMonitor
         If e.CloseReason = CloseReason.UserClosing Then
             e.Cancel = True
             Me.Hide()
-            frmMain.chkMontor.Checked = False
+            frmMain.chkMonitor.Checked = False
         End If
     End Sub
 End Class

@@ -177,11 +177,11 @@ Public Class ViewerTests
                    frmProgView.Close()
                    frmMonitor.Close()
                End Sub)
-        Assert.False(app.Ui(Function() frmMain.chkRealview.Checked OrElse frmMain.chkProgview.Checked OrElse frmMain.chkMontor.Checked))
+        Assert.False(app.Ui(Function() frmMain.chkRealview.Checked OrElse frmMain.chkProgview.Checked OrElse frmMain.chkMonitor.Checked))
         ' The monitor only hides, and the Window menu shows it again.
         Assert.False(app.Ui(Function() frmMonitor.Visible OrElse frmMonitor.IsDisposed))
-        app.Ui(Sub() frmMain.chkMontor.PerformClick())
-        Assert.True(app.Ui(Function() frmMonitor.Visible AndAlso frmMain.chkMontor.Checked))
+        app.Ui(Sub() frmMain.chkMonitor.PerformClick())
+        Assert.True(app.Ui(Function() frmMonitor.Visible AndAlso frmMain.chkMonitor.Checked))
     End Sub
 
     <Fact>

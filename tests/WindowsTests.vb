@@ -147,7 +147,7 @@ Public Class WindowsTests
     <Fact>
     Public Sub CommandLineSendsTK5AndShowsTheReply()
         app.Ui(Sub()
-                   frmMain.ToolStripMenuItem1.PerformClick()
+                   frmMain.tsmiFreeCmd.PerformClick()
                    frmMain.SetCv(3)
                    frmMain.SetCc(1)
                    frmMain.SetOutput(OUT_ON)
