@@ -1,4 +1,3 @@
-Imports Microsoft.VisualBasic.CallType
 Imports System.Net.Sockets
 Imports System.Text
 

@@ -442,8 +442,7 @@ Public Class frmMain
         Me.tsmiWindow.Enabled = False
 
         'フレームワークチェック
-        Dim strAsmUp As String = ""
-        strAsmUp = System.Reflection.Assembly.GetExecutingAssembly.ImageRuntimeVersion
+        Dim strAsmUp As String = System.Reflection.Assembly.GetExecutingAssembly.ImageRuntimeVersion
         ' ImageRuntimeVersion looks like "v4.0.30319". Returning here leaves the menus disabled
         ' and no thread started.
         If (-1 = strAsmUp.IndexOf("v4")) Then
@@ -578,7 +577,7 @@ Public Class frmMain
         'フォルダー存在チェック
         If (IO.Directory.Exists(cpConfig.strFilePath) = False) Then
             ' A missing folder falls back to My Documents, which then serves logs and dialogs.
-            cpConfig.strFilePath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments).ToString
+            cpConfig.strFilePath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
         End If
 
         'Initialize Interface
@@ -1234,8 +1233,7 @@ Public Class frmMain
         Dim sr As System.IO.StreamWriter = Nothing
         Dim sbbuff As New System.Text.StringBuilder(1024)
         Dim index As Integer
-        Dim demarca As String = ""
-        demarca = vbTab
+        Dim demarca As String = vbTab
 
         Try
             ' The file is deleted and then opened for append, so nothing of an older file remains.
@@ -1252,7 +1250,7 @@ Public Class frmMain
             sbbuff.Append(demarca)
             sbbuff.Append("SC2")
             sbbuff.Append(demarca)
-            sbbuff.Append(pspPS(intDevAddr).strName.ToString)
+            sbbuff.Append(pspPS(intDevAddr).strName)
             sr.WriteLine(sbbuff.ToString)
 
             sr.WriteLine(frmControl.txtOvp.Text)
@@ -1319,12 +1317,11 @@ Public Class frmMain
         Dim start As Integer
         Dim separat As Integer
         Dim intLength As Integer
-        Dim demarca As String = ""
+        Dim demarca As String = vbTab
         Dim ReadBuff As New System.Text.StringBuilder(1024)
         Dim sbCell As New System.Text.StringBuilder(1024)
         Dim index As Integer
 
-        demarca = vbTab
         start = 0 '検索開始位置
         separat = 0
 
@@ -1520,12 +1517,6 @@ Public Class frmMain
     ''' strDevice_Info keeps the limits already present but still enables the address list.
     ''' </summary>
     Private Sub GetTypeParam(ByRef psp As PowerSupplyProperty)
-        Dim i As Double = 0.0
-        Dim decade As Double = 0.0
-        Dim w As Double = 0.0
-        Dim str As String = ""
-        Dim index As Integer = 0
-        Dim weight As Integer = 0
         Dim blnPassCheck As Boolean = False
 
         If psp.strName.Contains("KX") Then
@@ -1635,7 +1626,6 @@ Public Class frmMain
     ''' </summary>
     Private Sub DataSend()
         Dim req As SendReq = Nothing
-        Dim blnResDq As Boolean 'キュー解析成功判定用変数
         Dim LocalStr As String
         Dim strBackup As String = ""
 
@@ -1647,7 +1637,7 @@ Public Class frmMain
 
                 If 0 < Me.qSend.Count Then
                     '送信キュー解析
-                    blnResDq = Me.qSend.TryDequeue(req)
+                    Me.qSend.TryDequeue(req)
                     'CR,LF 付加
                     LocalStr = req.Cmd & vbCrLf
                     '状態格納
