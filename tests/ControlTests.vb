@@ -99,7 +99,7 @@ Public Class ControlTests
         Return app.Ui(Function() GetType(WindowsApplication.frmMain).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmMain, New Object() {path}))
     End Function
 
-    '----------------------------------------------------------------------- issue 4
+    '-----------------------------------------------------------------------
     <Fact>
     Public Sub ManualOutputShowsMeasuredValuesAndOffDropsThem()
         SetVI(5D, 1D)
@@ -235,7 +235,7 @@ Public Class ControlTests
         Assert.Equal(New Point(0, 0), app.Ui(Function() frmControl.Location))
     End Sub
 
-    '----------------------------------------------------------------------- issue 5
+    '-----------------------------------------------------------------------
     <Fact>
     Public Sub ThreeRowProgramRunsItsRowsAndLoopsThenSwitchesOff()
         TypeProgram("2")
@@ -255,7 +255,7 @@ Public Class ControlTests
         Assert.True(app.WaitFor(Function() frmControl.btnStart.Enabled AndAlso Not frmControl.btnStop.Enabled))
         Assert.Equal(OUT_OFF, app.Ui(Function() Ps().intOutput))
 
-        ' Editing, locked while the program ran, is handed back (issue 12).
+        ' Editing, locked while the program ran, is handed back.
         Assert.True(app.Ui(Function() Not frmControl.DataGridView1.ReadOnly AndAlso frmControl.txtPrgLoop.Enabled AndAlso frmControl.cmbPrgMode.Enabled AndAlso frmControl.cmbAddr.Enabled))
         Assert.True(app.Ui(Function() frmMain.tsmiNew.Enabled AndAlso frmMain.tsmiOpen.Enabled AndAlso frmMain.tsmiSave.Enabled AndAlso frmMain.tsmiImport.Enabled))
     End Sub
