@@ -2330,7 +2330,7 @@ Public Class frmMain
         Dim dblSlew As Double
         If pmPrgManage.intMode = MODE_CV Then
             ' When no full step time remains, the setpoint jumps straight to the row target.
-            If ((row.dblTime * 1000 - swProgram.ElapsedMilliseconds) / 100 < 1) Or ((row.dblTime * 1000 - swProgram.ElapsedMilliseconds) / 100 <= 0) Then
+            If (row.dblTime * 1000 - swProgram.ElapsedMilliseconds) / 100 < 1 Then
                 pspPS(intDevAddr).dblVolt = row.dblVolt
             Else
                 ' Example: a ramp from 0 V to 10 V over 5 s starts with 5000 ms / 100 = 50 steps,
@@ -2353,7 +2353,7 @@ Public Class frmMain
 
             EnqueSend("OV" & pspPS(intDevAddr).dblVolt.ToString("F" & pspPS(intDevAddr).intVolt_Digit.ToString), SendStateNum.WAIT_ACK)
         Else
-            If ((row.dblTime * 1000 - swProgram.ElapsedMilliseconds) / 100 < 1) Or ((row.dblTime * 1000 - swProgram.ElapsedMilliseconds) / 100 <= 0) Then
+            If (row.dblTime * 1000 - swProgram.ElapsedMilliseconds) / 100 < 1 Then
                 pspPS(intDevAddr).dblCurr = row.dblCurr
             Else
                 dblSlew = (row.dblCurr - pspPS(intDevAddr).dblCurr) / ((row.dblTime * 1000 - swProgram.ElapsedMilliseconds) / 100)
