@@ -55,6 +55,15 @@ Public Module AppForms
             Return WindowsApplication.My.MyProject.Forms.frmAbout
         End Get
     End Property
+
+    ''' <summary>
+    ''' A copy of the unit's properties as frmMain holds them (GetPsParam).
+    ''' </summary>
+    Public Function Ps() As WindowsApplication.frmMain.PowerSupplyProperty
+        Dim p As New WindowsApplication.frmMain.PowerSupplyProperty
+        frmMain.GetPsParam(p)
+        Return p
+    End Function
 End Module
 
 ''' <summary>

@@ -34,12 +34,6 @@ Public Class ControlTests
                End Sub)
     End Sub
 
-    Private Shared Function Ps() As PowerSupplyProperty
-        Dim p As New PowerSupplyProperty
-        frmMain.GetPsParam(p)
-        Return p
-    End Function
-
     Private Shared Function Near(ByVal a As Double, ByVal b As Double) As Boolean
         Return Math.Abs(a - b) < 0.02
     End Function

@@ -70,11 +70,7 @@ Public Class ImportTests
         Next
 
         app.Ui(Sub() frmControl.btnStart.PerformClick())
-        Assert.True(app.WaitFor(Function()
-                                    Dim psp As frmMain.PowerSupplyProperty = Nothing
-                                    frmMain.GetPsParam(psp)
-                                    Return frmMain.intAppStat = frmMain.AppStateNum.APP_PROGRAM_RUN AndAlso psp.dblMeasVolt = 4
-                                End Function))
+        Assert.True(app.WaitFor(Function() frmMain.intAppStat = frmMain.AppStateNum.APP_PROGRAM_RUN AndAlso Ps().dblMeasVolt = 4))
         app.ToIdle()
     End Sub
 

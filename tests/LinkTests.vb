@@ -12,22 +12,14 @@ Public Class LinkTests
         app.ToIdle()
     End Sub
 
-    Private Function Unit() As frmMain.PowerSupplyProperty
-        Return app.Ui(Function()
-                          Dim psp As frmMain.PowerSupplyProperty = Nothing
-                          frmMain.GetPsParam(psp)
-                          Return psp
-                      End Function)
-    End Function
-
     <Fact>
     Public Sub IdentificationShowsModelAddressAndRanges()
         Dim strLabel As String = app.Ui(Function() frmMain.ToolStripStatusLabel1.Text)
 
         Assert.StartsWith("KX-100 (アドレス:1) / 0.00～40.95V", strLabel)
         Assert.Contains("0.000～10.237A", strLabel)
-        Assert.Equal("KX-100L", Unit().strName)
-        Assert.Equal(44.0, Unit().dblOvp)
+        Assert.Equal("KX-100L", app.Ui(Function() Ps().strName))
+        Assert.Equal(44.0, app.Ui(Function() Ps().dblOvp))
     End Sub
 
     <Fact>
