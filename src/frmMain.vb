@@ -958,15 +958,16 @@ Public Class frmMain
     ''' </summary>
     Private Sub ConnectCallback(ByVal ar As System.IAsyncResult)
         If (sockClient.Connected) Then
-            sockClient.BeginReceive(soClientRcv.bytBuff, 0, StateObject.buffsize, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, soClientRcv)
+            sockClient.BeginReceive(soClientRcv.bytBuff, 0, StateObject.buffsize, System.Net.Sockets.SocketFlags.None, AddressOf ReceiveCallback, sockClient)
         End If
     End Sub
 
     Private Sub ReceiveCallback(ByVal ar As System.IAsyncResult)
         Try
             ' Once the socket is closed, EndReceive throws. The empty Catch ends the chain of
-            ' receives.
-            Dim intRcvNum As Integer = sockClient.EndReceive(ar)
+            ' receives. The receive is ended on the socket it was begun on (its state), not on a
+            ' newer sockClient that Reconnect put in its place.
+            Dim intRcvNum As Integer = CType(ar.AsyncState, System.Net.Sockets.Socket).EndReceive(ar)
             ' A peer that closed the link reads 0 bytes: the chain of receives ends there too.
             If intRcvNum = 0 Then Return
             Dim func As New DataAnalyzeDelegate(AddressOf DataAnalyze)

@@ -170,11 +170,11 @@ Public Class AppFixture
     End Function
 
     ''' <summary>
-    ''' (Re)starts the stand-in unit at address 1 on PORT.
+    ''' (Re)starts the stand-in unit at address intAddr on PORT.
     ''' </summary>
-    Public Sub StartUnit(ByVal strModel As String, ByVal strRating As String, ByVal dblLoad As Double)
+    Public Sub StartUnit(ByVal strModel As String, ByVal strRating As String, ByVal dblLoad As Double, Optional ByVal intAddr As Integer = 1)
         StopUnit()
-        prcUnit = Process.Start(New ProcessStartInfo("mono", String.Join(" ", "StandInUnit.exe", PORT, 1, strModel, strRating, dblLoad.ToString(Globalization.CultureInfo.InvariantCulture))) With {
+        prcUnit = Process.Start(New ProcessStartInfo("mono", String.Join(" ", "StandInUnit.exe", PORT, intAddr, strModel, strRating, dblLoad.ToString(Globalization.CultureInfo.InvariantCulture))) With {
             .UseShellExecute = False, .RedirectStandardOutput = True,
             .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
         prcUnit.StandardOutput.ReadLine()

@@ -44,4 +44,31 @@ Public Class LinkTests
         app.Ui(Sub() RemoveHandler main.ToolStripStatusLabel1.TextChanged, handler)
         Assert.False(blnOffThread)
     End Sub
+
+    <Fact>
+    Public Sub PickingTheUnitsAddressAfterAnUnansweredIdentificationReachesIt()
+        app.StopUnit()
+        Assert.True(app.WaitFor(Function() frmMain.intAppStat = frmMain.AppStateNum.APP_OFFLINE AndAlso frmControl.cmbAddr.Enabled, 30000))
+        ' The unit at address 3 stays silent while address 1 is asked for, so a receive is still
+        ' pending on the open link when the identification times out.
+        app.StartUnit("KX-210", "L", 10, intAddr:=3)
+        app.Reconnect()
+        Assert.True(app.WaitFor(Function() frmMain.intAppStat <> frmMain.AppStateNum.APP_OFFLINE))
+        Assert.True(app.WaitFor(Function() frmMain.intAppStat = frmMain.AppStateNum.APP_OFFLINE, 60000))
+        Assert.Equal("(接続処理...)", app.Ui(Function() frmMain.ToolStripStatusLabel1.Text))
+
+        ' Picking closes that link. Its pending receive must end on the closed socket: ended on the
+        ' new one, Mono marks the new one not connected and nothing is sent (a race, which the
+        ' first such close in a run loses).
+        app.Ui(Sub() frmControl.cmbAddr.SelectedIndex = 2)
+        Assert.True(app.WaitOnline())
+        Assert.StartsWith("KX-210 (アドレス:3) / 0.00～61.42V", app.Ui(Function() frmMain.ToolStripStatusLabel1.Text))
+
+        ' A lost link, then address 1 picked again, brings the default unit back.
+        app.StartUnit("KX-100", "L", 10)
+        Assert.True(app.WaitFor(Function() frmMain.intAppStat = frmMain.AppStateNum.APP_OFFLINE AndAlso frmControl.cmbAddr.Enabled, 30000))
+        app.Ui(Sub() frmControl.cmbAddr.SelectedIndex = 0)
+        Assert.True(app.WaitOnline())
+        Assert.StartsWith("KX-100 (アドレス:1)", app.Ui(Function() frmMain.ToolStripStatusLabel1.Text))
+    End Sub
 End Class
